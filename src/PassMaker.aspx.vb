@@ -1,0 +1,61 @@
+Imports System.Text
+Imports Kontrole
+
+Public Class PassMaker
+    Inherits SecHandler
+
+#Region " Web Form Designer Generated Code "
+
+    'This call is required by the Web Form Designer.
+    <System.Diagnostics.DebuggerStepThrough()> Private Sub InitializeComponent()
+
+    End Sub
+
+    Protected WithEvents Header1 As Header
+    Protected WithEvents Footer1 As Footer
+
+    'NOTE: The following placeholder declaration is required by the Web Form Designer.
+    'Do not delete or move it.
+    Private designerPlaceholderDeclaration As System.Object
+
+    'NOTE: The following procedure is required by the Web Form Designer
+    'It can be modified using the Web Form Designer.
+    'Do not modify it using the code editor.
+    Private Sub Page_Init(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Init
+        'CODEGEN: This method call is required by the Web Form Designer
+        'Do not modify it using the code editor.
+        InitializeComponent()
+    End Sub
+
+#End Region
+
+    Protected WithEvents Label1 As System.Web.UI.WebControls.Label
+    Protected WithEvents txtLozinka As System.Web.UI.WebControls.TextBox
+    Protected WithEvents Label2 As System.Web.UI.WebControls.Label
+    Protected WithEvents txtHash As System.Web.UI.WebControls.TextBox
+    Protected WithEvents btnHash As System.Web.UI.WebControls.Button
+    Protected WithEvents RequiredFieldValidator1 As System.Web.UI.WebControls.RequiredFieldValidator
+    Protected WithEvents HEAD1 As Kontrole.Head
+    Protected WithEvents Menu1 As Kontrole.Menu
+
+    Private Sub btnHash_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnHash.Click
+        If Not Page.IsValid Then Exit Sub
+        txtHash.Text = SecurityUtility.HashText(txtLozinka.Text)
+    End Sub
+
+    Protected Overrides Sub OnPreRender(ByVal e As EventArgs)
+        ' Set the focus to the password field
+        Dim sb As StringBuilder
+        sb = New StringBuilder()
+        sb.Append("<script language=""javascript"">" & Chr(10))
+        sb.Append("<!--" & Chr(10))
+        sb.AppendFormat("" & Chr(9) & Chr(9) & "document.getElementById('{0}').focus();" & Chr(10), txtLozinka.ClientID)
+        sb.Append("// -->" & Chr(10))
+        sb.Append("</script>" & Chr(10))
+
+        If Not Page.IsStartupScriptRegistered(txtLozinka.ClientID & "_Focus") Then
+            Page.RegisterStartupScript(txtLozinka.ClientID & "_Focus", sb.ToString())
+        End If
+    End Sub
+
+End Class
