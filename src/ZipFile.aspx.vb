@@ -105,10 +105,6 @@ Public Class ZipFile
     Private Sub Page_UnLoad(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Unload
         Cache("dtDatoteke") = dtDatoteke
     End Sub
-    Private Sub Page_Dispose(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Disposed
-        ' Uklanjane DataTable-a iz Cachea
-        Cache.Remove("dtDatoteke")
-    End Sub
 
     '===========================================================================
     'Postavljanje fokusa na prvo polje
