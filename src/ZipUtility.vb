@@ -107,7 +107,7 @@ Public Module ZipUtility
         Try
             s = New ZipInputStream(File.OpenRead(path))
 
-            gInfo = "Arhiva je velika " & Math.Round(s.Length / 1024, 2) & " Kb"
+            gInfo = "Arhiva je velika " & Math.Round(New FileInfo(path).Length / 1024, 2) & " Kb"
 
             Dim X As Integer
             Dim entry As ZipEntry

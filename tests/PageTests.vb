@@ -23,7 +23,7 @@ Public Class PageTests
 
     <Fact>
     Public Sub PagesSendVisitorWithoutCookieToLogin()
-        For Each page As String In New String() {"Default.aspx", "PassMaker.aspx", "ZipFile.aspx", "Unzip.aspx"}
+        For Each page As String In New String() {"Default.aspx", "PassMaker.aspx", "ZipFile.aspx", "Unzip.aspx", "ZipInfo.aspx"}
             Dim b As New Browser
             b.Open(page)
             Assert.EndsWith("/Login.aspx", b.Url.AbsolutePath)
