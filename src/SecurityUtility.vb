@@ -11,11 +11,9 @@ Public NotInheritable Class SecurityUtility
     Private Sub New()
     End Sub
 
-    ' Placeholder values - replace with the real key and IV
-    Protected Shared Key() As Byte = {1, 2, 3, 4, 5, 6, 7, 8, _
-                                      9, 10, 11, 12, 13, 14, 15, 16, _
-                                      17, 18, 19, 20, 21, 22, 23, 24}
-    Protected Shared IV() As Byte = {1, 2, 3, 4, 5, 6, 7, 8}
+    ' Ključ i IV su slučajni i stvaraju se pri pokretanju aplikacije, pa šifrirani tekst vrijedi dok ona radi
+    Protected Shared Key() As Byte = New TripleDESCryptoServiceProvider().Key
+    Protected Shared IV() As Byte = New TripleDESCryptoServiceProvider().IV
     Protected Shared mCSP As SymmetricAlgorithm = New TripleDESCryptoServiceProvider()
 
     ''' <summary>
