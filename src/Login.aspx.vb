@@ -54,7 +54,8 @@ Public Class Login
             cookie = New HttpCookie("ZipLab")
             cookie.Values.Add("Ime", SecurityUtility.HashText(txtUsername.Text))
             cookie.Values.Add("Lozinka", SecurityUtility.HashText(txtLozinka.Text))
-            cookie.Expires = DateTime.MaxValue
+            ' Kolačić vrijedi do zatvaranja preglednika
+            cookie.Expires = DateTime.MinValue
             Response.AppendCookie(cookie)
             Dim identity As IIdentity
             Dim principal As IPrincipal

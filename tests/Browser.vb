@@ -11,7 +11,8 @@ Public Class Browser
     Public Shared ReadOnly Site As String = If(Environment.GetEnvironmentVariable("SITE_URL"), "http://127.0.0.1:8089/")
     Public Shared ReadOnly SiteRoot As String = Path.GetFullPath(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "..", "..", "..", "..", "src"))
 
-    Private ReadOnly client As New HttpClient(New HttpClientHandler With {.CookieContainer = New CookieContainer()})
+    Public ReadOnly Cookies As New CookieContainer()
+    Private ReadOnly client As New HttpClient(New HttpClientHandler With {.CookieContainer = Cookies})
     Public Html As String
     Public Url As Uri
 

@@ -7,6 +7,7 @@ Public Class PageTests
         Dim b As Browser = Browser.LoggedIn()
         Assert.EndsWith("/Default.aspx", b.Url.AbsolutePath)
         Assert.Contains("ZipFile.aspx", b.Html)
+        Assert.Equal(DateTime.MinValue, b.Cookies.GetCookies(b.Url)("ZipLab").Expires)
     End Sub
 
     <Fact>
