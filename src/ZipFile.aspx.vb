@@ -68,15 +68,15 @@ Public Class ZipFile
         Dim cName As String = e.CommandName
         Select Case cName
             Case "Del"
-                dtDatoteke.Rows.Remove(dtDatoteke.Rows.Find(id))
+                If Not dtDatoteke.Rows.Find(id) Is Nothing Then dtDatoteke.Rows.Remove(dtDatoteke.Rows.Find(id))
                 BindData()
         End Select
     End Sub
 
     Private Sub Page_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
-        ' Stavljanje DataTablea u Cache
-        If Page.IsPostBack Then
-            dtDatoteke = CType(Cache("dtDatoteke"), DataTable)
+        ' Stavljanje DataTablea u Session
+        If Page.IsPostBack AndAlso Not Session("dtDatoteke") Is Nothing Then
+            dtDatoteke = CType(Session("dtDatoteke"), DataTable)
         Else
             dtDatoteke = New DataTable("Datoteke")
             With dtDatoteke
@@ -97,13 +97,13 @@ Public Class ZipFile
 
                 .PrimaryKey = pk
             End With
-            Cache.Add("dtDatoteke", dtDatoteke, Nothing, Cache.NoAbsoluteExpiration, TimeSpan.FromMinutes(10), CacheItemPriority.High, Nothing)
+            Session("dtDatoteke") = dtDatoteke
             BindData()
         End If
     End Sub
 
     Private Sub Page_UnLoad(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Unload
-        Cache("dtDatoteke") = dtDatoteke
+        Session("dtDatoteke") = dtDatoteke
     End Sub
 
     '===========================================================================
@@ -123,8 +123,8 @@ Public Class ZipFile
     End Sub
 
     Private Sub btnDodajDatoteku_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnDodajDatoteku.Click
-        Dim filePath As String = Server.MapPath(txtFile.Text)
         Try
+            Dim filePath As String = Server.MapPath(txtFile.Text)
             If File.Exists(filePath) Then
                 AddToList(filePath)
                 BindData()
@@ -178,7 +178,8 @@ Public Class ZipFile
             ShowError("Morate specificirati minimalno jednu datoteku za zipanje!")
             Exit Sub
         End If
-        Dim destFile As String = txtDestFile.Text
+        Dim destFile As String = Path.GetFileName(txtDestFile.Text.Replace("\", "/"))
+        If destFile <> String.Empty AndAlso Path.GetExtension(destFile).ToLower() <> ".zip" Then destFile &= ".zip"
         Dim destFileOnDisk As String = Server.MapPath(Opcije.ZipedFilesDirectory & "/" & destFile)
         If destFile = String.Empty Then
             ShowError("Potrebno je upisati naziv odredišne datoteke!")

@@ -56,11 +56,15 @@ Public Class ZipInfo
             Exit Sub
         End If
 
-        zipFile = Server.MapPath(zipFile)
+        Try
+            zipFile = Server.MapPath(zipFile)
+        Catch
+            zipFile = String.Empty
+        End Try
         If Not File.Exists(zipFile) Then
             ShowError("Potrebno je odabrati valjanu putanju do datoteke!")
             Exit Sub
-        ElseIf Path.GetExtension(zipFile) <> ".zip" Then
+        ElseIf Path.GetExtension(zipFile).ToLower() <> ".zip" Then
             ShowError("Informacije je moguće dobiti samo za zip datoteke!")
             Exit Sub
         End If

@@ -38,6 +38,7 @@ Public Module ZipUtility
             s.Finish()
             s.Close()
         End Try
+        If Not success Then File.Delete(destFile)
         Return success
     End Function
 
@@ -77,21 +78,22 @@ Public Module ZipUtility
 
                     If Not IsInsideDirectory(System.Web.HttpContext.Current.Server.MapPath(dirPath), newFile) Then Continue Do
 
-                    Dim writer As FileStream = File.Create(newFile)
+                    Directory.CreateDirectory(Path.GetDirectoryName(newFile))
+                    Using writer As FileStream = File.Create(newFile)
 
-                    Dim size As Integer = 2048
-                    Dim data(2048) As Byte
+                        Dim size As Integer = 2048
+                        Dim data(2048) As Byte
 
-                    Do
-                        size = s.Read(data, 0, data.Length)
-                        If size > 0 Then
-                            writer.Write(data, 0, size)
-                        Else
-                            Exit Do
-                        End If
-                    Loop
+                        Do
+                            size = s.Read(data, 0, data.Length)
+                            If size > 0 Then
+                                writer.Write(data, 0, size)
+                            Else
+                                Exit Do
+                            End If
+                        Loop
 
-                    writer.Close()
+                    End Using
                 End If
             Loop
             unzippedPath = dirPath

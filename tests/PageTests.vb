@@ -42,18 +42,22 @@ Public Class PageTests
 
     <Fact>
     Public Sub ZipFileWritesArchiveOfListedFiles()
-        Dim name As String = Browser.UniqueName() & ".zip"
+        Dim name As String = Browser.UniqueName() & ".aspx"
         Dim b As Browser = Browser.LoggedIn()
         b.Open("ZipFile.aspx")
         b.Post("txtFile", "Login.aspx", "btnDodajDatoteku", "Dodaj datoteku")
         b.Post("txtFile", "Default.aspx", "btnDodajDatoteku", "Dodaj datoteku")
+        Dim other As Browser = Browser.LoggedIn()
+        other.Open("ZipFile.aspx")
+        other.Post("txtFile", "Web.config", "btnDodajDatoteku", "Dodaj datoteku")
         Dim delButton As String = Text.RegularExpressions.Regex.Match(b.Html, "name=""([^""]*btnDel)""").Groups(1).Value
         b.Post(delButton & ".x", "1", delButton & ".y", "1")
         Assert.DoesNotContain(">Login.aspx<", b.Html)
         Assert.Contains(">Default.aspx<", b.Html)
         b.Post("lstLevel", "5", "txtComment", "Komentar", "txtDestFile", name, "btnZip", "Zipaj")
-        Assert.Contains("~/Zip/" & name, b.Html)
-        Using zip As New SharpZip.ZipFile(Path.Combine(Browser.SiteRoot, "Zip", name))
+        Assert.Contains("~/Zip/" & name & ".zip", b.Html)
+        Assert.False(File.Exists(Path.Combine(Browser.SiteRoot, "Zip", name)))
+        Using zip As New SharpZip.ZipFile(Path.Combine(Browser.SiteRoot, "Zip", name & ".zip"))
             Assert.Equal("Komentar", zip.ZipFileComment)
             Assert.Equal(1, CInt(zip.Count))
             Assert.Equal("Default.aspx", zip(0).Name)
@@ -66,6 +70,8 @@ Public Class PageTests
         b.Open("ZipFile.aspx")
         b.Post("txtFile", "nema.txt", "btnDodajDatoteku", "Dodaj datoteku")
         Assert.Contains("nema.txt</b> ne postoji!", b.Html)
+        b.Post("txtFile", "C:\nema.txt", "btnDodajDatoteku", "Dodaj datoteku")
+        Assert.Contains("<span id=""lblError""", b.Html)
         b.Post("txtDestFile", "a.zip", "btnZip", "Zipaj")
         Assert.Contains("Morate specificirati minimalno jednu datoteku za zipanje!", b.Html)
         b.Post("txtFile", "Login.aspx", "btnDodajDatoteku", "Dodaj datoteku")
@@ -81,15 +87,15 @@ Public Class PageTests
     <Fact>
     Public Sub UnzipExtractsIntoNewFolderEachTime()
         Dim name As String = Browser.UniqueName()
-        MakeArchive(name, "a.txt")
+        MakeArchive(name, "mapa/a.txt")
         Dim b As Browser = Browser.LoggedIn()
         b.Open("Unzip.aspx")
         b.Post("txtFile", "Zip/" & name & ".zip", "btnUnzip", "Dekomprimiraj")
         Assert.Contains("~/UnZip/" & name & "<", b.Html)
-        Assert.Equal("sadržaj", File.ReadAllText(Path.Combine(Browser.SiteRoot, "UnZip", name, "a.txt")))
+        Assert.Equal("sadržaj", File.ReadAllText(Path.Combine(Browser.SiteRoot, "UnZip", name, "mapa", "a.txt")))
         b.Open("Unzip.aspx")
         b.Post("txtFile", "Zip/" & name & ".zip", "btnUnzip", "Dekomprimiraj")
-        Assert.True(File.Exists(Path.Combine(Browser.SiteRoot, "UnZip", name & "1", "a.txt")))
+        Assert.True(File.Exists(Path.Combine(Browser.SiteRoot, "UnZip", name & "1", "mapa", "a.txt")))
     End Sub
 
     <Fact>
@@ -99,6 +105,8 @@ Public Class PageTests
         b.Post("txtFile", "", "btnUnzip", "Dekomprimiraj")
         Assert.Contains("Potrebno je upisati putanju do zip datoteke!", b.Html)
         b.Post("txtFile", "Zip/nema.zip", "btnUnzip", "Dekomprimiraj")
+        Assert.Contains("Potrebno je odabrati valjanu putanju do datoteke!", b.Html)
+        b.Post("txtFile", "C:\arhiva.zip", "btnUnzip", "Dekomprimiraj")
         Assert.Contains("Potrebno je odabrati valjanu putanju do datoteke!", b.Html)
         b.Post("txtFile", "Web.config", "btnUnzip", "Dekomprimiraj")
         Assert.Contains("Informacije je moguće dobiti samo za zip datoteke!", b.Html)

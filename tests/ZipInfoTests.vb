@@ -27,6 +27,8 @@ Public Class ZipInfoTests
         Assert.Contains("Potrebno je upisati putanju do zip datoteke!", b.Html)
         b.Post("txtFile", "Zip/nema.zip", "btnInfo", "Informacije")
         Assert.Contains("Potrebno je odabrati valjanu putanju do datoteke!", b.Html)
+        b.Post("txtFile", "C:\arhiva.zip", "btnInfo", "Informacije")
+        Assert.Contains("Potrebno je odabrati valjanu putanju do datoteke!", b.Html)
         b.Post("txtFile", "Web.config", "btnInfo", "Informacije")
         Assert.Contains("Informacije je moguće dobiti samo za zip datoteke!", b.Html)
     End Sub
