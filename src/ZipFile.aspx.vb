@@ -68,7 +68,8 @@ Public Class ZipFile
         Dim cName As String = e.CommandName
         Select Case cName
             Case "Del"
-                If Not dtDatoteke.Rows.Find(id) Is Nothing Then dtDatoteke.Rows.Remove(dtDatoteke.Rows.Find(id))
+                Dim dr As DataRow = dtDatoteke.Rows.Find(id)
+                If Not dr Is Nothing Then dtDatoteke.Rows.Remove(dr)
                 BindData()
         End Select
     End Sub
