@@ -73,11 +73,11 @@ Public Class Login
     Protected Overrides Sub OnPreRender(ByVal e As EventArgs)
         ' Set the focus to the username field
         Dim sb As New StringBuilder()
-        sb.Append("<script language=""javascript"">" & Chr(10))
-        sb.Append("<!--" & Chr(10))
-        sb.AppendFormat("" & Chr(9) & Chr(9) & "document.getElementById('{0}').focus();" & Chr(10), txtUsername.ClientID)
-        sb.Append("// -->" & Chr(10))
-        sb.Append("</script>" & Chr(10))
+        sb.Append("<script language=""javascript"">" & ControlChars.Lf)
+        sb.Append("<!--" & ControlChars.Lf)
+        sb.AppendFormat(ControlChars.Tab & ControlChars.Tab & "document.getElementById('{0}').focus();" & ControlChars.Lf, txtUsername.ClientID)
+        sb.Append("// -->" & ControlChars.Lf)
+        sb.Append("</script>" & ControlChars.Lf)
 
         If Not Page.IsStartupScriptRegistered(txtUsername.ClientID & "_Focus") Then
             Page.RegisterStartupScript(txtUsername.ClientID & "_Focus", sb.ToString())

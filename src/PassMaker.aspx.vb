@@ -45,13 +45,12 @@ Public Class PassMaker
 
     Protected Overrides Sub OnPreRender(ByVal e As EventArgs)
         ' Set the focus to the password field
-        Dim sb As StringBuilder
-        sb = New StringBuilder()
-        sb.Append("<script language=""javascript"">" & Chr(10))
-        sb.Append("<!--" & Chr(10))
-        sb.AppendFormat("" & Chr(9) & Chr(9) & "document.getElementById('{0}').focus();" & Chr(10), txtLozinka.ClientID)
-        sb.Append("// -->" & Chr(10))
-        sb.Append("</script>" & Chr(10))
+        Dim sb As New StringBuilder()
+        sb.Append("<script language=""javascript"">" & ControlChars.Lf)
+        sb.Append("<!--" & ControlChars.Lf)
+        sb.AppendFormat(ControlChars.Tab & ControlChars.Tab & "document.getElementById('{0}').focus();" & ControlChars.Lf, txtLozinka.ClientID)
+        sb.Append("// -->" & ControlChars.Lf)
+        sb.Append("</script>" & ControlChars.Lf)
 
         If Not Page.IsStartupScriptRegistered(txtLozinka.ClientID & "_Focus") Then
             Page.RegisterStartupScript(txtLozinka.ClientID & "_Focus", sb.ToString())
