@@ -111,7 +111,7 @@ Public Module ZipUtility
 
             gInfo = "Arhiva je velika " & Math.Round(New FileInfo(path).Length / 1024, 2) & " Kb"
 
-            Dim X As Integer
+            Dim fileCount As Integer
             Dim entry As ZipEntry
 
             Do
@@ -119,7 +119,7 @@ Public Module ZipUtility
 
                 If entry Is Nothing Then Exit Do
 
-                If Not entry.IsDirectory Then X += 1
+                If Not entry.IsDirectory Then fileCount += 1
 
                 Dim CompSize As Double = Math.Round(entry.CompressedSize / 1024, 3)
                 Dim FileSize As Double = Math.Round(entry.Size / 1024, 3)
@@ -136,7 +136,7 @@ Public Module ZipUtility
                 dr("IsDir") = entry.IsDirectory
                 dt.Rows.Add(dr)
             Loop
-            gInfo = gInfo & ", te sadrži " & X.ToString & " datoteka."
+            gInfo = gInfo & ", te sadrži " & fileCount.ToString & " datoteka."
         Catch
         Finally
             If Not s Is Nothing Then s.Close()
