@@ -3,7 +3,6 @@ Imports System.Text
 Imports System.Collections.Specialized
 Imports System.Web.UI
 Imports System.Web.UI.WebControls
-Imports System.Web.Caching
 Imports ICSharpCode.SharpZipLib.Zip
 
 Imports Kontrole
